@@ -1,5 +1,5 @@
 ' Stand-in for the maker's aggregation engine Frm集計明細 (a shared library that can't be had here).
-' On Shown it sums the movements that gPara明細 asks for into gudtOutTable_1, one row per
+' Each time it is shown it sums the movements that gPara明細 asks for into gudtOutTable_1, one row per
 ' (GTENPO, GBUNRI, GBUMON), with each gPara基本 slot the program sets as a condition, and closes itself.
 ' It reads the views of stubs/db/schema.sql.
 Imports clsCommDB
@@ -73,7 +73,12 @@ Public Class Frm集計明細
         gstrHINBANFrom = "" : gstrHINBANTo = ""
     End Sub
 
-    Private Sub Frm集計明細_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
+    ''' <summary>Each ShowDialog runs the fetch once it is shown (Shown itself comes only on the first).</summary>
+    Private Sub Frm集計明細_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.VisibleChanged
+        If Me.Visible Then Me.BeginInvoke(New MethodInvoker(AddressOf sub集計))
+    End Sub
+
+    Private Sub sub集計()
         gudtOutTable_1 = New DataTable
         gudtOutTable_1.PrimaryKey = {gudtOutTable_1.Columns.Add("GTENPO", GetType(Integer)),
             gudtOutTable_1.Columns.Add("GBUNRI", GetType(Integer)), gudtOutTable_1.Columns.Add("GBUMON", GetType(Integer))}
