@@ -39,7 +39,7 @@ Public Class mFrmSK5004_売上予算推移表
     Private mdecTenpo_Z_Uri As Decimal = 0
 
     ''' <summary>
-    ''' Category-level running totals. They are cleared at every category or store break.
+    ''' Category-level running totals. They restart from the row that opens a category or store.
     ''' </summary>
     Private mdecBunri_Sir_Yos As Decimal = 0
     Private mdecBunri_Sir_Ukei As Decimal = 0
@@ -203,15 +203,15 @@ Public Class mFrmSK5004_売上予算推移表
             ElseIf intKeep_Tenpo = CInt(mRow_Main("TENPO")) And intKeep_Bumon <> CInt(mRow_Main("BUNRI")) Then
                 Call subﾃﾞｰﾀ設定＿Bunri(intI)
                 Call subﾃﾞｰﾀ設定＿Normal(intI)
-                mdecBunri_Sir_Yos = 0
-                mdecBunri_Sir_Ukei = 0
-                mdecBunri_Zai_Ukei = 0
-                mdecBunri_Uri_Yos = 0
-                mdecBunri_Uri = 0
-                mdecBunri_D_Uri = 0
-                mdecBunri_Loss = 0
-                mdecBunri_Ara_Kin = 0
-                mdecBunri_Z_Uri = 0
+                mdecBunri_Sir_Yos = CDec(mRow_Main("SIR_YOS"))
+                mdecBunri_Sir_Ukei = CDec(mRow_Main("SIR_UKEI"))
+                mdecBunri_Zai_Ukei = CDec(mRow_Main("ZAI_UKEI"))
+                mdecBunri_Uri_Yos = CDec(mRow_Main("URI_YOS"))
+                mdecBunri_Uri = CDec(mRow_Main("URI"))
+                mdecBunri_D_Uri = CDec(mRow_Main("D_URI"))
+                mdecBunri_Loss = CDec(mRow_Main("LOSS"))
+                mdecBunri_Ara_Kin = CDec(mRow_Main("ARA_KIN"))
+                mdecBunri_Z_Uri = CDec(mRow_Main("Z_URI"))
                 mdecTenpo_Sir_Yos += CDec(mRow_Main("SIR_YOS"))
                 mdecTenpo_Sir_Ukei += CDec(mRow_Main("SIR_UKEI"))
                 mdecTenpo_Zai_Ukei += CDec(mRow_Main("ZAI_UKEI"))
@@ -227,24 +227,24 @@ Public Class mFrmSK5004_売上予算推移表
                 Call subﾃﾞｰﾀ設定＿Tenpo(intI)
                 Call subﾃﾞｰﾀ設定＿Normal(intI)
 
-                mdecTenpo_Sir_Yos = 0
-                mdecTenpo_Sir_Ukei = 0
-                mdecTenpo_Zai_Ukei = 0
-                mdecTenpo_Uri_Yos = 0
-                mdecTenpo_Uri = 0
-                mdecTenpo_D_Uri = 0
-                mdecTenpo_Loss = 0
-                mdecTenpo_Ara_Kin = 0
-                mdecTenpo_Z_Uri = 0
-                mdecBunri_Sir_Yos = 0
-                mdecBunri_Sir_Ukei = 0
-                mdecBunri_Zai_Ukei = 0
-                mdecBunri_Uri_Yos = 0
-                mdecBunri_Uri = 0
-                mdecBunri_D_Uri = 0
-                mdecBunri_Loss = 0
-                mdecBunri_Ara_Kin = 0
-                mdecBunri_Z_Uri = 0
+                mdecTenpo_Sir_Yos = CDec(mRow_Main("SIR_YOS"))
+                mdecTenpo_Sir_Ukei = CDec(mRow_Main("SIR_UKEI"))
+                mdecTenpo_Zai_Ukei = CDec(mRow_Main("ZAI_UKEI"))
+                mdecTenpo_Uri_Yos = CDec(mRow_Main("URI_YOS"))
+                mdecTenpo_Uri = CDec(mRow_Main("URI"))
+                mdecTenpo_D_Uri = CDec(mRow_Main("D_URI"))
+                mdecTenpo_Loss = CDec(mRow_Main("LOSS"))
+                mdecTenpo_Ara_Kin = CDec(mRow_Main("ARA_KIN"))
+                mdecTenpo_Z_Uri = CDec(mRow_Main("Z_URI"))
+                mdecBunri_Sir_Yos = CDec(mRow_Main("SIR_YOS"))
+                mdecBunri_Sir_Ukei = CDec(mRow_Main("SIR_UKEI"))
+                mdecBunri_Zai_Ukei = CDec(mRow_Main("ZAI_UKEI"))
+                mdecBunri_Uri_Yos = CDec(mRow_Main("URI_YOS"))
+                mdecBunri_Uri = CDec(mRow_Main("URI"))
+                mdecBunri_D_Uri = CDec(mRow_Main("D_URI"))
+                mdecBunri_Loss = CDec(mRow_Main("LOSS"))
+                mdecBunri_Ara_Kin = CDec(mRow_Main("ARA_KIN"))
+                mdecBunri_Z_Uri = CDec(mRow_Main("Z_URI"))
                 intKeep_Bumon = mRow_Main("BUNRI")
                 intKeep_Tenpo = mRow_Main("TENPO")
             End If

@@ -469,6 +469,7 @@ Public Class mFrmSK5004
         '-----------------------------------------------
         '終了処理(次の画面の処理の妨げになるため）
         '-----------------------------------------------
+        Me.Enabled = True   'Mono closes no disabled form
         Me.Close()
 
     End Sub
