@@ -331,7 +331,7 @@ Public Class mFrmSK5004_売上予算推移表
         Dim d As IDataObject
         d = Clipboard.GetDataObject()
         'Bitmap形式かどうか調べる
-        If d.GetDataPresent(DataFormats.Bitmap) Then
+        If d IsNot Nothing AndAlso d.GetDataPresent(DataFormats.Bitmap) Then   'Mono: Nothing on an empty clipboard
             Dim bmp As Bitmap = CType(d.GetData(DataFormats.Bitmap), Bitmap)
             ' With gintSYS_TYPE 0 the file goes to the current working directory. Otherwise it
             ' goes to a relative LOCALUSER\<user id>\ folder, which must already exist for Save to

@@ -32,6 +32,10 @@ Public Class mFrmRptPrint
                 mImage = Image.FromFile(fncImage_Path)
                 Using dlg As New PrintPreviewDialog
                     dlg.Document = mDoc
+                    ' Mono's preview toolbar only logs its print button: print from it here
+                    For Each tlb As ToolBar In dlg.Controls.OfType(Of ToolBar)()
+                        AddHandler tlb.ButtonClick, Sub(s, ev) If Equals(ev.Button.Tag, 0) Then mDoc.PrintController = New StandardPrintController : mDoc.Print()
+                    Next
                     dlg.ShowDialog(Me)
                 End Using
             Case 2
