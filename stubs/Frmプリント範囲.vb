@@ -271,6 +271,7 @@ Public Class Frmプリント範囲
             gbox.Controls.Add(btn)
         Next
         Me.Controls.Add(gbox)
+        gbox.BringToFront()
         Return gbox
     End Function
 
