@@ -149,25 +149,25 @@ Namespace clsCommDB
             End Try
         End Function
 
-        ''' <summary>Runs a query with the values as parameters @p0, @p1, ...</summary>
+        ''' <summary>A command with the values as parameters @p0, @p1, ...</summary>
+        Private Shared Function fncCommand(ByVal cnn As NpgsqlConnection, ByVal strSQL As String, ByVal objValues() As Object) As NpgsqlCommand
+            Dim cmd As New NpgsqlCommand(strSQL, cnn)
+            For i As Integer = 0 To objValues.Length - 1
+                cmd.Parameters.AddWithValue("p" & i, objValues(i))
+            Next
+            Return cmd
+        End Function
+
         Friend Shared Function fncSelect(ByVal cnn As NpgsqlConnection, ByVal strSQL As String, ByVal ParamArray objValues() As Object) As DataTable
             Dim dtb As New DataTable
-            Using cmd As New NpgsqlCommand(strSQL, cnn)
-                For i As Integer = 0 To objValues.Length - 1
-                    cmd.Parameters.AddWithValue("p" & i, objValues(i))
-                Next
-                Using adp As New NpgsqlDataAdapter(cmd)
-                    adp.Fill(dtb)
-                End Using
+            Using adp As New NpgsqlDataAdapter(fncCommand(cnn, strSQL, objValues))
+                adp.Fill(dtb)
             End Using
             Return dtb
         End Function
 
         Friend Shared Function fncExecute(ByVal cnn As NpgsqlConnection, ByVal strSQL As String, ByVal ParamArray objValues() As Object) As Integer
-            Using cmd As New NpgsqlCommand(strSQL, cnn)
-                For i As Integer = 0 To objValues.Length - 1
-                    cmd.Parameters.AddWithValue("p" & i, objValues(i))
-                Next
+            Using cmd As NpgsqlCommand = fncCommand(cnn, strSQL, objValues)
                 Return cmd.ExecuteNonQuery()
             End Using
         End Function
