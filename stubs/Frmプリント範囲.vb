@@ -229,9 +229,10 @@ Public Class Frmプリント範囲
             Else
                 Dim lngInit As Long = If(txt Is txtFrom, udt.mlngInitFrom, udt.mlngInitTo)
                 txt.Text = If(udt.mintNoteFlag = 2, Format(lngInit, "0000/00/00"), CStr(lngInit))
-                txt.NnsMinValue = udt.mlngInitFrom
-                txt.NnsMaxValue = udt.mlngInitTo
-                If udt.mintNoteFlag = 2 Then txt.NnsMinValue = 0 : txt.NnsMaxValue = 0
+                If udt.mintNoteFlag <> 2 Then
+                    txt.NnsMinValue = udt.mlngInitFrom
+                    txt.NnsMaxValue = udt.mlngInitTo
+                End If
             End If
             AddHandler txt.Enter, AddressOf txt_Enter
             AddHandler txt.Leave, AddressOf txt_Leave
@@ -425,7 +426,7 @@ Public Class Frm選択
     End Sub
 
     Protected Function fnc選択Data() As udt選択Data()
-        Dim udt(mintCd.Length) As udt選択Data
+        Dim udt(mintCd.Length - 1) As udt選択Data
         For i As Integer = 0 To mintCd.Length - 1
             udt(i) = New udt選択Data With {.blnSEL = clb.GetItemChecked(i), .intCd = mintCd(i)}
         Next
@@ -459,7 +460,7 @@ Public Class Frm店舗選択
     Public mudtTENPO_SET() As udt店舗選択Data = {}
     Protected Overrides Sub subSelect_Set()
         mintTenpo_Max = mintCd.Length
-        ReDim mudtTENPO_SET(mintTenpo_Max)
+        ReDim mudtTENPO_SET(mintTenpo_Max - 1)
         For i As Integer = 0 To mintTenpo_Max - 1
             mudtTENPO_SET(i) = New udt店舗選択Data With {.blnTSEL = clb.GetItemChecked(i), .intCd = mintCd(i), .strTNM = mstrNm(i)}
         Next
@@ -472,7 +473,7 @@ Public Class Frm部門選択
     Public mudtBUMON_SET() As udt部門選択Data = {}
     Protected Overrides Sub subSelect_Set()
         mintBumon_Max = mintCd.Length
-        ReDim mudtBUMON_SET(mintBumon_Max)
+        ReDim mudtBUMON_SET(mintBumon_Max - 1)
         For i As Integer = 0 To mintBumon_Max - 1
             mudtBUMON_SET(i) = New udt部門選択Data With {.blnBSEL = clb.GetItemChecked(i), .intCd = mintCd(i)}
         Next
