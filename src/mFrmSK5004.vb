@@ -293,6 +293,7 @@ Public Class mFrmSK5004
         mstrCommand = Command()
 
         subXml_画面定義_Read()
+        If Me.IsDisposed Then Exit Sub   'closed on message 90
 
         ' The buffer is cleared, keyed by company and then read. Period start and closing day feed
         ' gobj日付管理 when printing.
@@ -316,6 +317,7 @@ Public Class mFrmSK5004
     End Sub
 
     Private Sub FrmSK5004_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        If Me.IsDisposed Then Exit Sub   'Mono raises Shown even after a Close in Load
         '-----------------------------------------------
         'プリント範囲
         '-----------------------------------------------
@@ -545,6 +547,7 @@ Public Class mFrmSK5004
                     End If
                 End With
                 sr01.Close()
+                Me.Enabled = True   'Mono closes no disabled form
                 Me.Close()
             End Try
         Else

@@ -101,18 +101,16 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub F7_WritesTheScreenImageIntoThePdf()
+    Public Sub F7_WritesTheReportWindowsImageIntoThePdf()
         Dim strPdf As String = Path.ChangeExtension(mstrFile, ".PDF")
-        Using bmp As New Bitmap(300, 150)
-            bmp.Save("ScreenImage.bmp", Imaging.ImageFormat.Bmp)
-        End Using
+        File.Delete("ScreenImage.bmp")
         CType(gobjCommDB, CommDB).strFile = strPdf
         mfrm.CntFP.cntFkey_Down_Chk(7)
         Dim strText As String = File.ReadAllText(strPdf, Text.Encoding.ASCII)
         File.Delete(strPdf)
         Assert.StartsWith("%PDF", strText)
         Assert.Matches("/Subtype\s*/Image", strText)
-        Assert.Matches("/Width 300\b", strText)
+        Assert.Matches("/Width " & mfrm.Width & "\b", strText)
         Assert.Equal("ＰＤＦファイルを作成しました。", mfrm.CntFP.mcntFPstrMsg)
     End Sub
 

@@ -28,20 +28,16 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub BrokenDefinitionFile_ShowsMessage90()
+    Public Sub BrokenDefinitionFile_ShowsMessage90_AndTheProgramEnds()
         File.WriteAllText(Env.DefFile, "<XmlData><Xml名称>broken")
-        gobjCommDB.mstrPATH = Env.Bin
-        gobjCommDB.pfc共通開始(Nothing)
-        gobjCommDB.pfcDBOpen()
-        gstrAPL_PATH = Env.Bin
         Dim strMsg As String = Nothing
         Dim drv As New Driver(Function()
                                   strMsg = Driver.MsgBoxText()
                                   Return strMsg IsNot Nothing
                               End Function)
-        PrivateCall(New mFrmSK5004, "subXml_画面定義_Read")
-        drv.Check()
+        RunProgram(drv)
         Assert.Equal("画面定義ファイルに誤りがあります。", strMsg)
+        Assert.Null(gobjCommDB)
     End Sub
 
     <Fact>
