@@ -241,12 +241,29 @@ Public Class Frmプリント範囲
         Next
         txtFrom.Location = New Point(udt.mintPosX, udt.mintPosY)
         Me.Controls.Add(txtFrom)
+        Dim intRight As Integer = If(intI = C_店舗, fnc店舗名_Set(txtFrom, lbl店舗NmFrom), txtFrom.Right)
         If udt.mintToTxtFlag = 1 Then
-            Me.Controls.Add(New Label With {.Text = "～", .Location = New Point(txtFrom.Right + 4, udt.mintPosY + 3), .Size = New Size(24, 24)})
-            txtTo.Location = New Point(txtFrom.Right + 30, udt.mintPosY)
+            Me.Controls.Add(New Label With {.Text = "～", .Location = New Point(intRight + 4, udt.mintPosY + 3), .Size = New Size(24, 24)})
+            txtTo.Location = New Point(intRight + 30, udt.mintPosY)
             Me.Controls.Add(txtTo)
+            If intI = C_店舗 Then fnc店舗名_Set(txtTo, lbl店舗NmTo)
         End If
     End Sub
+
+    ''' <summary>The store name beside the box: when the box is left, the name in TENPO of the typed code ("" for none). Returns its right edge.</summary>
+    Private Function fnc店舗名_Set(ByVal txt As TextBox, ByVal lbl As Label) As Integer
+        lbl.AutoSize = False
+        lbl.Location = New Point(txt.Right + 4, txt.Top + 3)
+        lbl.Size = New Size(120, 24)
+        Me.Controls.Add(lbl)
+        AddHandler txt.Leave, Sub(s, ev)
+                                  Dim dtb As DataTable = Nothing
+                                  If IsNumeric(txt.Text) Then dtb = mclsCommDB.fncSelect(mcnnMate, "SELECT NM FROM TENPO WHERE KAISYA = @p0 AND CD = @p1",
+                                                                                         CInt(gobjCommDB.Xml初期設定.Xml会社), CLng(txt.Text))
+                                  lbl.Text = If(dtb IsNot Nothing AndAlso dtb.Rows.Count > 0, CStr(dtb.Rows(0)("NM")), "")
+                              End Sub
+        Return lbl.Right
+    End Function
 
     ''' <summary>A check or radio group from its data; shown when mintFlag is 1, boxes checked from mblnchkNmN_Chk.</summary>
     Private Function fncBox_Group(ByVal udt As udtBox項目Data, ByVal blnRadio As Boolean, ByVal intGroup As Integer) As GroupBox

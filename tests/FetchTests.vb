@@ -87,6 +87,23 @@ Public Class FetchTests
     End Sub
 
     <Fact>
+    Public Sub TypedStoreRange_NamesBothStoresOnTheReport()
+        gstrAPL_PATH = Env.Bin
+        PrivateCall(New mFrmSK5004, "subXml_画面定義_Read")
+        Dim enc As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
+        File.WriteAllText(Env.DefFile, File.ReadAllText(Env.DefFile, enc).Replace("店舗コード*:      ,0010,", "店舗コード*:      ,0001,"), enc)
+        Dim strStores As String = Nothing
+        Dim drv As New Driver
+        drv = New Driver(Steps(drv, Sub(frm) strStores = frm.lbl店舗NmFrom.Text,
+                               Function()
+                                   Env.Type(gFrmプリント範囲.txt店舗From, "1") : Env.Type(gFrmプリント範囲.txt店舗To, "2")
+                                   Return True
+                               End Function))
+        RunProgram(drv)
+        Assert.Equal("本店～駅前店", strStores)
+    End Sub
+
+    <Fact>
     Public Sub NoStoreChosen_ShowsMessage15_AndNoReport()
         Dim strMsg As String = Nothing
         Dim drv As New Driver
