@@ -10,6 +10,7 @@ Friend Class Driver
     Private ReadOnly mPoster As New Control
     Private ReadOnly mStart As Date = Now
     Private mBusy As Boolean
+    Private ReadOnly mForms As New HashSet(Of Form)
     Public Failure As Exception
 
     Public Sub New(ByVal ParamArray steps() As Func(Of Boolean))
@@ -31,6 +32,7 @@ Friend Class Driver
     Private Sub mTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mTimer.Tick
         If mBusy Then Exit Sub
         mBusy = True
+        mForms.UnionWith(Application.OpenForms.Cast(Of Form))
         Try
             If mSteps.Count = 0 Then
                 mTimer.Stop()
@@ -47,8 +49,12 @@ Friend Class Driver
         mBusy = False
     End Sub
 
+    ''' <summary>Stops the steps and disposes the forms they saw: Mono finalizes an undisposed dialog by laying out its owner, whose fonts may be gone by then, and that ends the process.</summary>
     Public Sub Check()
         mTimer.Stop()
+        For Each frm As Form In mForms
+            frm.Dispose()
+        Next
         If Failure IsNot Nothing Then Throw New Exception("a step failed", Failure)
         Assert.True(mSteps.Count = 0, "steps not reached: " & mSteps.Count)
     End Sub
