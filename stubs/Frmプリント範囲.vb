@@ -250,17 +250,17 @@ Public Class Frmプリント範囲
         End If
     End Sub
 
-    ''' <summary>The store name beside the box: when the box is left, the name in TENPO of the typed code ("" for none). Returns its right edge.</summary>
+    ''' <summary>The store name beside the box: when the box is left, the name of the typed code in the store list read at Load ("" for none). Returns its right edge.</summary>
     Private Function fnc店舗名_Set(ByVal txt As TextBox, ByVal lbl As Label) As Integer
         lbl.AutoSize = False
         lbl.Location = New Point(txt.Right + 4, txt.Top + 3)
         lbl.Size = New Size(120, 24)
         Me.Controls.Add(lbl)
         AddHandler txt.Leave, Sub(s, ev)
-                                  Dim dtb As DataTable = Nothing
-                                  If IsNumeric(txt.Text) Then dtb = mclsCommDB.fncSelect(mcnnMate, "SELECT NM FROM TENPO WHERE KAISYA = @p0 AND CD = @p1",
-                                                                                         CInt(gobjCommDB.Xml初期設定.Xml会社), CLng(txt.Text))
-                                  lbl.Text = If(dtb IsNot Nothing AndAlso dtb.Rows.Count > 0, CStr(dtb.Rows(0)("NM")), "")
+                                  lbl.Text = ""
+                                  For Each udt As udt店舗選択Data In gFrm店舗選択.mudtTENPO_SET
+                                      If IsNumeric(txt.Text) AndAlso udt.intCd = CDec(txt.Text) Then lbl.Text = udt.strTNM
+                                  Next
                               End Sub
         Return lbl.Right
     End Function
