@@ -119,6 +119,14 @@ Friend Module Env
         drv.Check()
     End Sub
 
+    ''' <summary>Writes the default screen definition as a first start does, with strOld replaced by strNew.</summary>
+    Public Sub EditDefinition(ByVal strOld As String, ByVal strNew As String)
+        gstrAPL_PATH = Bin
+        PrivateCall(New mFrmSK5004, "subXml_画面定義_Read")
+        Dim enc As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
+        File.WriteAllText(DefFile, File.ReadAllText(DefFile, enc).Replace(strOld, strNew), enc)
+    End Sub
+
     Public Function PrivateCall(ByVal obj As Object, ByVal strName As String, ByVal ParamArray args() As Object) As Object
         Return obj.GetType.GetMethod(strName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(obj, args)
     End Function

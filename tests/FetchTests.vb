@@ -88,10 +88,7 @@ Public Class FetchTests
 
     <Fact>
     Public Sub TypedStoreRange_NamesBothStoresOnTheReport()
-        gstrAPL_PATH = Env.Bin
-        PrivateCall(New mFrmSK5004, "subXml_画面定義_Read")
-        Dim enc As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
-        File.WriteAllText(Env.DefFile, File.ReadAllText(Env.DefFile, enc).Replace("店舗コード*:      ,0010,", "店舗コード*:      ,0001,"), enc)
+        Env.EditDefinition("店舗コード*:      ,0010,", "店舗コード*:      ,0001,")
         Dim strStores As String = Nothing
         Dim drv As New Driver
         drv = New Driver(Steps(drv, Sub(frm) strStores = frm.lbl店舗NmFrom.Text,

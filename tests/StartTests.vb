@@ -78,11 +78,7 @@ Public Class StartTests
 
     <Fact>
     Public Sub Argument3_ChecksMonthly_WhenThePeriodGroupIsShown()
-        Dim frm As New mFrmSK5004
-        gstrAPL_PATH = Env.Bin
-        PrivateCall(frm, "subXml_画面定義_Read")
-        File.WriteAllText(Env.DefFile, File.ReadAllText(Env.DefFile, Text.Encoding.GetEncoding("Shift_JIS")).Replace("Dummy,0,期間指定", "Dummy,1,期間指定"),
-                          Text.Encoding.GetEncoding("Shift_JIS"))
+        Env.EditDefinition("Dummy,0,期間指定", "Dummy,1,期間指定")
         Dim blnMonthly As Boolean
         Dim drv As New Driver
         drv = New Driver(
