@@ -159,10 +159,10 @@ Public Class mFrmSK5004_売上予算推移表
         Dim intRecCNT As Integer = 0
         Dim intKeep_Tenpo As Integer = 0
         Dim intKeep_Bumon As Integer = 0
+        Dim intRow As Integer = 0
 
-        ' Each data row keeps its own index, then one category subtotal row and one store total
-        ' row follow. For 5 data rows that is indices 0 to 4, then 5 and 6, so 7 rows.
-        Me.mrs売上予算推移表.MaxMRows = gdtbMain.Rows.Count + 2
+        ' Each data row, then a subtotal row after each category and a total row after each store.
+        Me.mrs売上予算推移表.MaxMRows = gdtbMain.Rows.Count + gdtbMain.DefaultView.ToTable(True, "TENPO", "BUNRI").Rows.Count + gdtbMain.DefaultView.ToTable(True, "TENPO").Rows.Count
 
         'Visibleをfalse
         Me.mrs売上予算推移表.Visible = False
@@ -181,7 +181,7 @@ Public Class mFrmSK5004_売上予算推移表
             End If
 
             If intKeep_Tenpo = CInt(mRow_Main("TENPO")) And intKeep_Bumon = CInt(mRow_Main("BUNRI")) Then
-                Call subﾃﾞｰﾀ設定＿Normal(intI)
+                Call subﾃﾞｰﾀ設定＿Normal(intRow)
                 mdecBunri_Sir_Yos += CDec(mRow_Main("SIR_YOS"))
                 mdecBunri_Sir_Ukei += CDec(mRow_Main("SIR_UKEI"))
                 mdecBunri_Zai_Ukei += CDec(mRow_Main("ZAI_UKEI"))
@@ -201,8 +201,12 @@ Public Class mFrmSK5004_売上予算推移表
                 mdecTenpo_Ara_Kin += CDec(mRow_Main("ARA_KIN"))
                 mdecTenpo_Z_Uri += CDec(mRow_Main("Z_URI"))
             ElseIf intKeep_Tenpo = CInt(mRow_Main("TENPO")) And intKeep_Bumon <> CInt(mRow_Main("BUNRI")) Then
-                Call subﾃﾞｰﾀ設定＿Bunri(intI)
-                Call subﾃﾞｰﾀ設定＿Normal(intI)
+                ' The subtotal closes the previous row's category.
+                mRow_Main = gdtbMain.Rows(intI - 1)
+                Call subﾃﾞｰﾀ設定＿Bunri(intRow)
+                intRow = intRow + 1
+                mRow_Main = gdtbMain.Rows(intI)
+                Call subﾃﾞｰﾀ設定＿Normal(intRow)
                 mdecBunri_Sir_Yos = CDec(mRow_Main("SIR_YOS"))
                 mdecBunri_Sir_Ukei = CDec(mRow_Main("SIR_UKEI"))
                 mdecBunri_Zai_Ukei = CDec(mRow_Main("ZAI_UKEI"))
@@ -223,9 +227,12 @@ Public Class mFrmSK5004_売上予算推移表
                 mdecTenpo_Z_Uri += CDec(mRow_Main("Z_URI"))
                 intKeep_Bumon = mRow_Main("BUNRI")
             ElseIf intKeep_Tenpo <> CInt(mRow_Main("TENPO")) Then
-                Call subﾃﾞｰﾀ設定＿Bunri(intI)
-                Call subﾃﾞｰﾀ設定＿Tenpo(intI)
-                Call subﾃﾞｰﾀ設定＿Normal(intI)
+                mRow_Main = gdtbMain.Rows(intI - 1)
+                Call subﾃﾞｰﾀ設定＿Bunri(intRow)
+                Call subﾃﾞｰﾀ設定＿Tenpo(intRow + 1)
+                intRow = intRow + 2
+                mRow_Main = gdtbMain.Rows(intI)
+                Call subﾃﾞｰﾀ設定＿Normal(intRow)
 
                 mdecTenpo_Sir_Yos = CDec(mRow_Main("SIR_YOS"))
                 mdecTenpo_Sir_Ukei = CDec(mRow_Main("SIR_UKEI"))
@@ -248,13 +255,15 @@ Public Class mFrmSK5004_売上予算推移表
                 intKeep_Bumon = mRow_Main("BUNRI")
                 intKeep_Tenpo = mRow_Main("TENPO")
             End If
+            intRow = intRow + 1
         Next
 
-        ' After a completed For loop, intI equals gdtbMain.Rows.Count. The last subtotal goes
-        ' there and the last store total goes one row below, which is why MaxMRows adds 2.
-        Call subﾃﾞｰﾀ設定＿Bunri(intI)
-        intI = intI + 1
-        Call subﾃﾞｰﾀ設定＿Tenpo(intI)
+        ' The last category's subtotal and the last store's total follow the last row, if any.
+        If gdtbMain.Rows.Count > 0 Then
+            Call subﾃﾞｰﾀ設定＿Bunri(intRow)
+            intRow = intRow + 1
+            Call subﾃﾞｰﾀ設定＿Tenpo(intRow)
+        End If
 
         Me.mrs売上予算推移表.Visible = True
 
@@ -286,6 +295,7 @@ Public Class mFrmSK5004_売上予算推移表
                 Call subScreenImage_Get()
                 gintPrintType = 1
                 objrpt.ShowDialog()
+                objrpt.Dispose()
                 objrpt = Nothing
                 Exit Select
 
@@ -293,6 +303,7 @@ Public Class mFrmSK5004_売上予算推移表
                 Call subScreenImage_Get()
                 gintPrintType = 2
                 objrpt.ShowDialog()
+                objrpt.Dispose()
                 objrpt = Nothing
                 Exit Select
 
@@ -310,6 +321,7 @@ Public Class mFrmSK5004_売上予算推移表
                 If intRET = 0 Then
                     gintPrintType = 3
                     objrpt.ShowDialog()
+                    objrpt.Dispose()
                     objrpt = Nothing
                 End If
                 Exit Select
@@ -341,6 +353,7 @@ Public Class mFrmSK5004_売上予算推移表
             Else
                 bmp.Save("LOCALUSER" & "\" & gobjCommDB.gstrUSER_ID & "\" & "ScreenImage.bmp", System.Drawing.Imaging.ImageFormat.Bmp)
             End If
+            bmp.Dispose()
         End If
     End Sub
 

@@ -1397,19 +1397,19 @@ Public Class mFrmSK5004
         End Select
         '全店を集計
         If gblnAllTenpo = True Then
-            Dim myRow As DataRow
             gItemData.intTENPO = 99999
-            darySearchData(0) = gItemData.intTENPO
-            darySearchData(1) = gItemData.intBunri
-            darySearchData(2) = gItemData.intBumon
-            ' Find takes the key values in PrimaryKey order (TENPO, BUNRI, BUMON). It throws if
-            ' the table has no primary key, so subMainDataTable_Set must have run first.
-            myRow = gdtbMain.Rows.Find(darySearchData)
-            If myRow Is Nothing Then
-                Call subMain_Insert(intTYpe)
-            Else
-                Call subMain_Update(intTYpe, myRow)
-            End If
+        End If
+        Dim myRow As DataRow
+        darySearchData(0) = gItemData.intTENPO
+        darySearchData(1) = gItemData.intBunri
+        darySearchData(2) = gItemData.intBumon
+        ' Find takes the key values in PrimaryKey order (TENPO, BUNRI, BUMON). It throws if
+        ' the table has no primary key, so subMainDataTable_Set must have run first.
+        myRow = gdtbMain.Rows.Find(darySearchData)
+        If myRow Is Nothing Then
+            Call subMain_Insert(intTYpe)
+        Else
+            Call subMain_Update(intTYpe, myRow)
         End If
 
     End Sub
@@ -1503,17 +1503,17 @@ Public Class mFrmSK5004
         End Select
         '全店を集計
         If gblnAllTenpo = True Then
-            Dim myRow As DataRow
             ' All stores share key 99999, so this table ends with one row of overall purchases,
             ' stock and sales.
             gItemData.intTENPO = 99999
-            darySearchData(0) = gItemData.intTENPO
-            myRow = gdtbTenpoTotal.Rows.Find(darySearchData)
-            If myRow Is Nothing Then
-                Call subTenpoTotal_Insert(intTYpe)
-            Else
-                Call subTenpoTotal_Update(intTYpe, myRow)
-            End If
+        End If
+        Dim myRow As DataRow
+        darySearchData(0) = gItemData.intTENPO
+        myRow = gdtbTenpoTotal.Rows.Find(darySearchData)
+        If myRow Is Nothing Then
+            Call subTenpoTotal_Insert(intTYpe)
+        Else
+            Call subTenpoTotal_Update(intTYpe, myRow)
         End If
 
     End Sub
@@ -1622,6 +1622,7 @@ Public Class mFrmSK5004
                     '設定画面呼び出し
                     objFrm設定 = New FrmSK5004_設定
                     objFrm設定.ShowDialog()
+                    objFrm設定.Dispose()
                     objFrm設定 = Nothing
                     ' The function keys are redrawn after the settings dialog closes.
                     .CntFP.cntsubFP_Disp(1)
@@ -1641,6 +1642,7 @@ Public Class mFrmSK5004
                         If mdecRec_Cnt > 0 Then
                             'ﾌﾟﾚﾋﾞｭｰ表示
                             mrpt集計表.ShowDialog()
+                            mrpt集計表.Dispose()
                             mrpt集計表 = Nothing
                         End If
                     End If
@@ -2073,7 +2075,7 @@ Public Class mFrmSK5004
             End If
 
             ' ================== 仕入先 ============================
-            If gudt項目Data(C_仕入先).mintFlag = 1 Then
+            If gudt項目Data(C_仕入先).mintFlag <> 0 Then
                 If gudt項目Data(C_仕入先).mintFlag = 10 Or _
                     gudt項目Data(C_仕入先).mintFlag = 11 Then
                     '範囲指定複数あり
@@ -2091,7 +2093,7 @@ Public Class mFrmSK5004
 
             ' ================== メーカー/ブランド ========================
 
-            If gudt項目Data(C_メーカー).mintFlag = 1 Then
+            If gudt項目Data(C_メーカー).mintFlag <> 0 Then
                 If gudt項目Data(C_メーカー).mintFlag = 10 Or _
                     gudt項目Data(C_メーカー).mintFlag = 11 Then
                     '範囲指定複数あり
@@ -2448,8 +2450,8 @@ Public Class mFrmSK5004
             End With
             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
             ' The report totals depend on this flag: subRowData_Syori and
-            ' subRowData_Syori_TenpoTotal add a row only when it is True, and Shown pre-checks box
-            ' 3 of check group 1 for that reason.
+            ' subRowData_Syori_TenpoTotal sum all stores under 99999 when it is True, else each
+            ' store keeps its own rows. Shown pre-checks box 3 of check group 1.
             gblnAllTenpo = gFrmプリント範囲.chk1_3.Checked
             ' Clear removes rows only. This stops totals from a previous F12 run adding into this
             ' one.

@@ -48,24 +48,44 @@ Public Class FetchTests
         Return gdtbMain.Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray.Select(Function(v) CDec(v).ToString("0")))).ToArray
     End Function
 
-    <Fact>
-    Public Sub F12_SumsEachFetchPerDepartment_ShowsTheReport_AndF1GoesBack()
-        Dim strRows() As String = Nothing
-        Dim strGrid As New List(Of String)
+    ''' <summary>Runs F12 after the steps given; gives gdtbMain's rows and the report's rows as "name:purchases:share of the store's sales".</summary>
+    Private Function RunF12(ByVal ParamArray before() As Func(Of Boolean)) As String()()
+        Dim strOut()() As String = Nothing
         Dim drv As New Driver
         drv = New Driver(Steps(drv, Sub(frm)
-                                        strRows = Rows()
-                                        For i As Integer = 0 To frm.mrs売上予算推移表.MaxMRows - 1
-                                            strGrid.Add(frm.mrs売上予算推移表.Item(i, "ｱｲﾃﾑ区分").Text & ":" & frm.mrs売上予算推移表.Item(i, "仕入（上代）").Text)
-                                        Next
-                                    End Sub))
+                                        With frm.mrs売上予算推移表
+                                            strOut = {Rows(), Enumerable.Range(0, .MaxMRows).Select(Function(i) .Item(i, "ｱｲﾃﾑ区分").Text & ":" & .Item(i, "仕入（上代）").Text & ":" & .Item(i, "売構成比").Text).ToArray}
+                                        End With
+                                    End Sub, before))
         RunProgram(drv)
+        Return strOut
+    End Function
+
+    <Fact>
+    Public Sub F12_SumsEachFetchPerDepartment_ShowsTheReport_AndF1GoesBack()
+        Dim strOut()() As String = RunF12()
         ' TENPO, BUNRI, BUMON, SIR_YOS, SIR_UKEI, ZAI_UKEI, URI_YOS, URI, D_URI, LOSS, ARA_KIN, Z_URI; 999 left out
         Assert.Equal({"99999,10,101,1200,1000,5200,1000,800,480,-50,320,700",
                       "99999,10,102,1800,2000,3000,1500,1200,700,-30,500,0",
                       "99999,20,201,2500,3000,2500,2000,1500,900,0,600,1000",
-                      "99999,20,202,600,4000,900,700,600,350,-20,250,500"}, strRows)
-        Assert.Equal({"婦人衣料:1,000", "紳士衣料:2,000", "食品:3,000", "日用品:4,000", "生活:7,000", "合　計:10,000"}, strGrid)
+                      "99999,20,202,600,4000,900,700,600,350,-20,250,500"}, strOut(0))
+        Assert.Equal({"婦人衣料:1,000:19.05", "紳士衣料:2,000:28.57", "衣料:3,000:47.62", "食品:3,000:35.71", "日用品:4,000:14.29", "生活:7,000:50.00", "合　計:10,000:97.62"}, strOut(1))
+    End Sub
+
+    <Fact>
+    Public Sub StoreTotalUnchecked_KeepsEachStoreApart_WithItsSubtotalsAndTotal()
+        Env.EditDefinition("Dummy,0,プリント店舗,", "Dummy,1,プリント店舗,")
+        Dim strOut()() As String = RunF12(Function()
+                                               gFrmプリント範囲.chk1_3.Checked = False
+                                               Return True
+                                           End Function)
+        Assert.Equal({"1,10,101,1200,1000,5200,1000,800,480,-50,320,700", "1,10,102,0,2000,0,0,0,0,0,0,0",
+                      "1,20,202,600,0,0,700,600,350,-20,250,0", "2,10,102,1800,0,3000,1500,1200,700,-30,500,0",
+                      "2,20,201,0,3000,0,0,0,0,0,0,1000", "2,20,202,0,0,900,0,0,0,0,0,0",
+                      "3,20,201,2500,0,2500,2000,1500,900,0,600,0", "3,20,202,0,4000,0,0,0,0,0,0,500"}, strOut(0))
+        Assert.Equal({"婦人衣料:1,000:53.33", "紳士衣料:2,000:0.00", "衣料:3,000:53.33", "日用品:0:40.00", "生活:0:40.00", "合　計:3,000:93.33",
+                      "紳士衣料:0:100.00", "衣料:0:100.00", "食品:3,000:0.00", "日用品:0:0.00", "生活:3,000:0.00", "合　計:3,000:100.00",
+                      "食品:0:100.00", "日用品:4,000:0.00", "生活:4,000:100.00", "合　計:4,000:100.00"}, strOut(1))
     End Sub
 
     <Fact>

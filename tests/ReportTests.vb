@@ -46,7 +46,7 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub Shown_LaysOutDepartments_TheLastCategorysSubtotal_AndTheTotal()
+    Public Sub Shown_LaysOutDepartments_EachCategorysSubtotal_AndTheTotal_OrNothingForNoRows()
         Dim grid As GrapeCity.Win.ElTabelle.MultiRowSheet = mfrm.mrs売上予算推移表
         Dim strRows As New List(Of String)
         For i As Integer = 0 To grid.MaxMRows - 1
@@ -54,10 +54,17 @@ Public Class ReportTests
         Next
         Assert.Equal({"婦人衣料 1,000 1,000 800 80.00 50 40.00",
                       "紳士衣料 2,000 1,500 1,200 80.00 30 41.67",
+                      "衣料 3,000 2,500 2,000 80.00 80 41.00",
                       "食品 3,000 2,000 1,500 75.00 0 40.00",
                       "日用品 4,000 700 600 85.71 20 41.67",
                       "生活 7,000 2,700 2,100 77.78 20 40.48",
                       "合　計 10,000 5,200 4,100 78.85 100 40.73"}, strRows)
+
+        gdtbMain.Clear()
+        Dim frm As New mFrmSK5004_売上予算推移表
+        frm.Show()
+        Assert.Equal(0, frm.mrs売上予算推移表.MaxMRows)
+        frm.Close()
     End Sub
 
     <Fact>
