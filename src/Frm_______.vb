@@ -138,8 +138,8 @@ Public Class mFrmSK5004_売上予算推移表
                 End If
             End If
 
-            If .gudt項目Data(C_店舗).mintFlag = 10 Or .gudt項目Data(C_店舗).mintFlag = 10 Then
-                ' Flag 10 lists every selected store name followed by a comma, so the text keeps a
+            If .gudt項目Data(C_店舗).mintFlag = 10 Or .gudt項目Data(C_店舗).mintFlag = 11 Then
+                ' Flags 10 and 11 list every selected store name followed by a comma, so the text keeps a
                 ' trailing comma. strCd is built but not shown.
                 For intI = 0 To gFrmプリント範囲.gFrm店舗選択.mintTenpo_Max - 1
                     If gFrmプリント範囲.gFrm店舗選択.mudtTENPO_SET(intI).blnTSEL = True Then

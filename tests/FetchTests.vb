@@ -121,6 +121,16 @@ Public Class FetchTests
     End Sub
 
     <Fact>
+    Public Sub StoreListWithFlag11_NamesTheChosenStores()
+        Env.EditDefinition("店舗コード*:      ,0010,", "店舗コード*:      ,0011,")
+        Dim strStores As String = Nothing
+        Dim drv As New Driver
+        drv = New Driver(Steps(drv, Sub(frm) strStores = frm.lbl店舗NmFrom.Text))
+        RunProgram(drv)
+        Assert.Equal("本店,駅前店,郊外店,", strStores)
+    End Sub
+
+    <Fact>
     Public Sub NoStoreChosen_ShowsMessage15_AndNoReport()
         Dim strMsg As String = Nothing
         Dim drv As New Driver
