@@ -48,13 +48,13 @@ Public Class FetchTests
         Return gdtbMain.Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray.Select(Function(v) CDec(v).ToString("0")))).ToArray
     End Function
 
-    ''' <summary>Runs F12 after the steps given; gives gdtbMain's rows and the report's rows as "name:purchases:share of the store's sales".</summary>
+    ''' <summary>Runs F12 after the steps given; gives gdtbMain's rows, the report's rows as "name:purchases:share of the store's sales" and its store line.</summary>
     Private Function RunF12(ByVal ParamArray before() As Func(Of Boolean)) As String()()
         Dim strOut()() As String = Nothing
         Dim drv As New Driver
         drv = New Driver(Steps(drv, Sub(frm)
                                         With frm.mrs売上予算推移表
-                                            strOut = {Rows(), Enumerable.Range(0, .MaxMRows).Select(Function(i) .Item(i, "ｱｲﾃﾑ区分").Text & ":" & .Item(i, "仕入（上代）").Text & ":" & .Item(i, "売構成比").Text).ToArray}
+                                            strOut = {Rows(), Enumerable.Range(0, .MaxMRows).Select(Function(i) .Item(i, "ｱｲﾃﾑ区分").Text & ":" & .Item(i, "仕入（上代）").Text & ":" & .Item(i, "売構成比").Text).ToArray, New String() {frm.lbl店舗NmFrom.Text}}
                                         End With
                                     End Sub, before))
         RunProgram(drv)
@@ -90,44 +90,27 @@ Public Class FetchTests
 
     <Fact>
     Public Sub ChosenStoreAndSeason_LimitEveryFetch_AndNameTheStores()
-        Dim strRows() As String = Nothing
-        Dim strStores As String = Nothing
         Dim drv As New Driver
-        Dim before As New List(Of Func(Of Boolean))
-        before.AddRange(Choose(drv, 1, 1))
-        before.AddRange(Choose(drv, 19, 1))
-        drv = New Driver(Steps(drv, Sub(frm)
-                                        strRows = Rows()
-                                        strStores = frm.lbl店舗NmFrom.Text
-                                    End Sub, before.ToArray))
-        RunProgram(drv)
+        Dim strOut()() As String = RunF12(Choose(drv, 1, 1).Concat(Choose(drv, 19, 1)).ToArray)
         Assert.Equal({"99999,10,101,1200,1000,5200,1000,800,480,-50,320,700",
-                      "99999,20,202,600,0,0,700,0,0,0,0,0"}, strRows)
-        Assert.Equal("本店,", strStores)
+                      "99999,20,202,600,0,0,700,0,0,0,0,0"}, strOut(0))
+        Assert.Equal("本店,", strOut(2)(0))
     End Sub
 
     <Fact>
     Public Sub TypedStoreRange_NamesBothStoresOnTheReport()
         Env.EditDefinition("店舗コード*:      ,0010,", "店舗コード*:      ,0001,")
-        Dim strStores As String = Nothing
-        Dim drv As New Driver
-        drv = New Driver(Steps(drv, Sub(frm) strStores = frm.lbl店舗NmFrom.Text,
-                               Function()
-                                   Env.Type(gFrmプリント範囲.txt店舗From, "1") : Env.Type(gFrmプリント範囲.txt店舗To, "2")
-                                   Return True
-                               End Function))
-        RunProgram(drv)
-        Assert.Equal("本店～駅前店", strStores)
+        Dim strOut()() As String = RunF12(Function()
+                                               Env.Type(gFrmプリント範囲.txt店舗From, "1") : Env.Type(gFrmプリント範囲.txt店舗To, "2")
+                                               Return True
+                                           End Function)
+        Assert.Equal("本店～駅前店", strOut(2)(0))
     End Sub
 
     <Fact>
     Public Sub StoreListWithFlag11_NamesTheChosenStores()
         Env.EditDefinition("店舗コード*:      ,0010,", "店舗コード*:      ,0011,")
-        Dim strStores As String = Nothing
-        Dim drv As New Driver
-        drv = New Driver(Steps(drv, Sub(frm) strStores = frm.lbl店舗NmFrom.Text))
-        RunProgram(drv)
-        Assert.Equal("本店,駅前店,郊外店,", strStores)
+        Assert.Equal("本店,駅前店,郊外店,", RunF12()(2)(0))
     End Sub
 
     <Fact>
