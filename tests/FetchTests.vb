@@ -1,4 +1,4 @@
-''' <summary>Jobs 3, 8 and 12: F12 fetches, sums and shows the report; F1 goes back; the store and season choice.</summary>
+''' <summary>F12 fetches, sums and shows the report; F1 goes back; the store and season choice.</summary>
 Public Class FetchTests
     Public Sub New()
         Env.Reset()

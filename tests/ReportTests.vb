@@ -1,4 +1,4 @@
-''' <summary>Jobs 4-7 and 9 on the report screen for a gdtbMain of two categories, and the settings form.</summary>
+''' <summary>The report screen for a gdtbMain of two categories: its rows, F8 CSV and F7 PDF; and the settings form.</summary>
 Public Class ReportTests
     Implements IDisposable
     Private ReadOnly mstrFile As String = Path.Combine(Path.GetTempPath, "sk5004_test.CSV")

@@ -1,6 +1,6 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-''' <summary>Jobs 1, 2, 10 and 11: start-up, the screen definition, the argument, the operator and the end.</summary>
+''' <summary>Start-up, the screen definition, the argument, the operator and the end.</summary>
 Public Class StartTests
     Public Sub New()
         Env.Reset()
