@@ -2443,8 +2443,7 @@ Public Class mFrmSK5004
             .CntFP.mcntFPintPbar(1) = 1
             .CntFP.cntsubFP_Disp(6)
             With gobjCommDB
-                ' C_季節F (37) serves here as a message number, not as a field index.
-                If .FncGET_MSG(C_季節F, C_季節F) = True Then
+                If .FncGET_MSG(37, 37) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
             End With

@@ -564,11 +564,11 @@ Public Class mFrmSK5004_売上予算推移表
             '仕予算比
             If CDec(drBase("SIR_UKEI")) = 0 Or CDec(drBase("SIR_YOS")) = 0 Then
                 ' A ratio with a zero on either side is written as 0.00 rather than divided.
-                strCsvWrite = strCsvWrite & Format(0, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(0, "###0.00") & ","
             Else
                 ' Purchase against budget in percent. For example, SIR_UKEI 1200 and SIR_YOS 1000
                 ' give 120.00.
-                strCsvWrite = strCsvWrite & Format(CDec(drBase("SIR_UKEI")) / CDec(drBase("SIR_YOS")) * 100, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(CDec(drBase("SIR_UKEI")) / CDec(drBase("SIR_YOS")) * 100, "###0.00") & ","
             End If
             '仕構成比
             objUpperKey(0) = drBase("TENPO")
@@ -576,13 +576,13 @@ Public Class mFrmSK5004_売上予算推移表
             ' that column. A store missing from it gets 0.00.
             drUpper = gdtbTenpoTotal.Rows.Find(objUpperKey)
             If drUpper Is Nothing Then
-                strCsvWrite = strCsvWrite & Format(0, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(0, "###0.00") & ","
             ElseIf CDec(drBase("SIR_UKEI")) = 0 Or CDec(drUpper("SIR_UKEI")) = 0 Then
-                strCsvWrite = strCsvWrite & Format(0, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(0, "###0.00") & ","
             Else
                 ' Share of the store's purchases. For example, 300 out of a store total of 1200
                 ' gives 25.00.
-                strCsvWrite = strCsvWrite & Format(CDec(drBase("SIR_UKEI")) / CDec(drUpper("SIR_UKEI")) * 100, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(CDec(drBase("SIR_UKEI")) / CDec(drUpper("SIR_UKEI")) * 100, "###0.00") & ","
             End If
             '在庫（上代）
             strCsvWrite = strCsvWrite & drBase("ZAI_UKEI").ToString & ","
@@ -590,11 +590,11 @@ Public Class mFrmSK5004_売上予算推移表
             objUpperKey(0) = drBase("TENPO")
             drUpper = gdtbTenpoTotal.Rows.Find(objUpperKey)
             If drUpper Is Nothing Then
-                strCsvWrite = strCsvWrite & Format(0, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(0, "###0.00") & ","
             ElseIf CDec(drBase("ZAI_UKEI")) = 0 Or CDec(drUpper("ZAI_UKEI")) = 0 Then
-                strCsvWrite = strCsvWrite & Format(0, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(0, "###0.00") & ","
             Else
-                strCsvWrite = strCsvWrite & Format(CDec(drBase("ZAI_UKEI")) / CDec(drUpper("ZAI_UKEI")) * 100, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(CDec(drBase("ZAI_UKEI")) / CDec(drUpper("ZAI_UKEI")) * 100, "###0.00") & ","
             End If
             '売上予算（上代）
             strCsvWrite = strCsvWrite & drBase("URI_YOS").ToString & ","
@@ -606,44 +606,44 @@ Public Class mFrmSK5004_売上予算推移表
             End If
             '売予算比
             If CDec(drBase("URI")) = 0 Or CDec(drBase("URI_YOS")) = 0 Then
-                strCsvWrite = strCsvWrite & Format(0, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(0, "###0.00") & ","
             Else
-                strCsvWrite = strCsvWrite & Format(CDec(drBase("URI")) / CDec(drBase("URI_YOS")) * 100, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(CDec(drBase("URI")) / CDec(drBase("URI_YOS")) * 100, "###0.00") & ","
             End If
             '売構成比
             objUpperKey(0) = drBase("TENPO")
             drUpper = gdtbTenpoTotal.Rows.Find(objUpperKey)
             If drUpper Is Nothing Then
-                strCsvWrite = strCsvWrite & Format(0, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(0, "###0.00") & ","
             ElseIf CDec(drBase("URI")) = 0 Or CDec(drUpper("URI")) = 0 Then
-                strCsvWrite = strCsvWrite & Format(0, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(0, "###0.00") & ","
             Else
-                strCsvWrite = strCsvWrite & Format(CDec(drBase("URI")) / CDec(drUpper("URI")) * 100, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(CDec(drBase("URI")) / CDec(drUpper("URI")) * 100, "###0.00") & ","
             End If
             'ロス
             strCsvWrite = strCsvWrite & CDec(drBase("LOSS")) * -1 & ","
             'ロス率
             If CDec(drBase("LOSS")) = 0 Or CDec(drBase("URI")) + (CDec(drBase("LOSS")) * -1) = 0 Then
-                strCsvWrite = strCsvWrite & Format(0, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(0, "###0.00") & ","
             Else
                 ' Loss rate is loss over sales plus loss. For example, LOSS -50 and URI 950 give
                 ' -50 / 1000 * -100 = 5.00.
-                strCsvWrite = strCsvWrite & Format(CDec(drBase("LOSS")) / (CDec(drBase("URI")) + (CDec(drBase("LOSS")) * -1)) * -100, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(CDec(drBase("LOSS")) / (CDec(drBase("URI")) + (CDec(drBase("LOSS")) * -1)) * -100, "###0.00") & ","
             End If
             '粗利率
             If CDec(drBase("ARA_KIN")) = 0 Or CDec(drBase("URI")) = 0 Then
-                strCsvWrite = strCsvWrite & Format(0, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(0, "###0.00") & ","
             Else
                 ' For example, ARA_KIN 300 over URI 1000 gives 30.00.
-                strCsvWrite = strCsvWrite & Format(CDec(drBase("ARA_KIN")) / CDec(drBase("URI")) * 100, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(CDec(drBase("ARA_KIN")) / CDec(drBase("URI")) * 100, "###0.00") & ","
             End If
             '前年比
             If CDec(drBase("URI")) = 0 Or CDec(drBase("Z_URI")) = 0 Then
-                strCsvWrite = strCsvWrite & Format(0, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(0, "###0.00") & ","
             Else
                 ' Sales against the previous year's Z_URI. For example, 1100 over 1000 gives
                 ' 110.00.
-                strCsvWrite = strCsvWrite & Format(CDec(drBase("URI")) / CDec(drBase("Z_URI")) * 100, "###0.00").ToString & ","
+                strCsvWrite = strCsvWrite & Format(CDec(drBase("URI")) / CDec(drBase("Z_URI")) * 100, "###0.00") & ","
             End If
 
             ' Accumulated only after the line is built, for FncCSV_Total_Line.
@@ -724,7 +724,7 @@ Public Class mFrmSK5004_売上予算推移表
         strCsvWrite = strCsvWrite & Format(mdecTenpo_Loss * -1, "#0") & ","
         'ロス率
         If mdecTenpo_Loss = 0 Or mdecTenpo_Uri + (mdecTenpo_Loss * -1) = 0 Then
-            strCsvWrite = strCsvWrite & Format(0, "###0.00").ToString & ","
+            strCsvWrite = strCsvWrite & Format(0, "###0.00") & ","
         Else
             strCsvWrite = strCsvWrite & Format(mdecTenpo_Loss / (mdecTenpo_Uri + (mdecTenpo_Loss * -1)) * -100, "###0.00") & ","
         End If
